@@ -105,7 +105,7 @@ Public Class ViewModel
                 End If
             Next
             ' A root with no checked children keeps its False state. A root whose children are all
-            ' checked becomes checked.
+            ' checked becomes checked, and one with only some checked becomes indeterminate (Nothing).
             If selCount > 0 Then
                 If selCount = itemCount Then
                     [myClass].IsSelected = True
@@ -190,13 +190,13 @@ Public Class clsMenuItem
             Me.OnPropertyChanged("Description")
         End Set
     End Property
-    Dim m_isSelected As Boolean
-    Property IsSelected() As Boolean
+    Dim m_isSelected As Boolean? = False
+    Property IsSelected() As Boolean?
         Get
             Return m_isSelected
         End Get
-        Set(value As Boolean)
-            If m_isSelected = value Then Exit Property
+        Set(value As Boolean?)
+            If Nullable.Equals(m_isSelected, value) Then Exit Property
             m_isSelected = value
             Me.OnPropertyChanged("IsSelected")
         End Set

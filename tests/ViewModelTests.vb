@@ -14,10 +14,10 @@ Public Class ViewModelTests
             Assert.InRange(root.Children.Count, 3, 14)
             Assert.Equal(Enumerable.Range(100, root.Children.Count), root.Children.Select(Function(c) c.ID))
             Assert.All(root.Children, Sub(c) Assert.Contains(c.Description, RootList.Select(Function(r) r & " Child")))
-            Dim checkedCount = root.Children.Where(Function(c) c.IsSelected).Count()
-            Assert.Equal(checkedCount = root.Children.Count, root.IsSelected)
+            Dim checkedCount = root.Children.Where(Function(c) c.IsSelected = True).Count()
+            Assert.Equal(If(checkedCount = 0, False, If(checkedCount = root.Children.Count, True, New Boolean?)), root.IsSelected)
         Next
-        Dim checkedChildren = model.Menus.SelectMany(Function(m) m.Children.Where(Function(c) c.IsSelected).Select(Function(c) (m.ID, m.Children.IndexOf(c))))
+        Dim checkedChildren = model.Menus.SelectMany(Function(m) m.Children.Where(Function(c) c.IsSelected = True).Select(Function(c) (m.ID, m.Children.IndexOf(c))))
         Assert.Equal({(0, 1), (1, 0), (1, 2)}, checkedChildren)
         Assert.Equal({100, 101}, model.Menus(3).Children(0).Children.Select(Function(c) c.ID))
         Assert.Empty(model.Menus(3).Children(1).Children)
@@ -46,11 +46,11 @@ Public Class ViewModelTests
         Dim item As New clsMenuItem
         Dim names As New List(Of String)
         AddHandler item.PropertyChanged, Sub(sender, e) names.Add(e.PropertyName)
-        For Each change In {Sub() item.IsSelected = True, Sub() item.IsExpanded = True, Sub() item.Description = "Menu", Sub() item.ID = 7}
+        For Each change In {Sub() item.IsSelected = True, Sub() item.IsSelected = Nothing, Sub() item.IsExpanded = True, Sub() item.Description = "Menu", Sub() item.ID = 7}
             change()
             change()
         Next
-        Assert.Equal({"IsSelected", "IsExpanded", "Description", "ID"}, names)
+        Assert.Equal({"IsSelected", "IsSelected", "IsExpanded", "Description", "ID"}, names)
 
         AddHandler item.PropertyChanged, Sub(sender, e) Throw New InvalidOperationException()
         item.IsSelected = False
