@@ -95,11 +95,11 @@ Public Class ViewModel
         Menus.Item(1).Children.Item(2).IsSelected = True
         ' Object-typed variables make these member calls late-bound, which compiles only with
         ' Option Strict Off.
-        For Each [myClass] As Object In Menus
-            Dim itemCount As Integer = [myClass].Children.Count
+        For Each root As Object In Menus
+            Dim itemCount As Integer = root.Children.Count
             Dim selCount As Integer = 0
-            For Item1 As Integer = 0 To [myClass].Children.Count - 1
-                Dim myChild As Object = [myClass].Children(Item1)
+            For index As Integer = 0 To root.Children.Count - 1
+                Dim myChild As Object = root.Children(index)
                 If myChild.IsSelected = True Then
                     selCount = selCount + 1
                 End If
@@ -108,9 +108,9 @@ Public Class ViewModel
             ' checked becomes checked, and one with only some checked becomes indeterminate (Nothing).
             If selCount > 0 Then
                 If selCount = itemCount Then
-                    [myClass].IsSelected = True
+                    root.IsSelected = True
                 Else
-                    [myClass].IsSelected = Nothing
+                    root.IsSelected = Nothing
                 End If
             End If
         Next
