@@ -119,13 +119,13 @@ Public Class ViewModel
         Menus.Item(3).Children(0).Children.Add(New clsMenuItem With {.ID = 100, .Description = "Level 2 Child 1", .IsSelected = False, .Children = New ObservableCollection(Of clsMenuItem)})
         Menus.Item(3).Children(0).Children.Add(New clsMenuItem With {.ID = 101, .Description = "Level 2 Child 2", .IsSelected = False, .Children = New ObservableCollection(Of clsMenuItem)})
     End Sub
-    Private Sub AddChildren(ByVal gd As clsMenuItem, ByVal levelNo As Integer)
+    Private Sub AddChildren(ByVal parent As clsMenuItem, ByVal levelNo As Integer)
         ' Each call seeds a new Random from the tick count, so calls made within the same tick
         ' repeat the same counts and descriptions.
         Dim rnd As New Random
         ' The upper bound is exclusive, so each parent gets 3 to 14 children.
         Dim noChildren As Integer = rnd.Next(3, 15)
-        Dim newGD As clsMenuItem
+        Dim child As clsMenuItem
         ' Builds "1" followed by levelNo zeros. For example, levelNo 2 gives "100", so the
         ' children get IDs 100, 101 and so on.
         Dim BaseID As String = "1"
@@ -134,17 +134,17 @@ Public Class ViewModel
         Next
         Dim StartID As Integer = Integer.Parse(BaseID)
         For counter As Integer = 0 To noChildren - 1
-            newGD = New clsMenuItem
-            newGD.ID = StartID + counter
-            newGD.Description = ChildList(rnd.Next(10))
-            newGD.IsSelected = False
-            newGD.Children = New ObservableCollection(Of clsMenuItem)
+            child = New clsMenuItem
+            child.ID = StartID + counter
+            child.Description = ChildList(rnd.Next(10))
+            child.IsSelected = False
+            child.Children = New ObservableCollection(Of clsMenuItem)
             ' With NoLevels = 1 and a start level of 2 this never recurses. Deeper levels come
             ' only from explicit adds.
             If levelNo < NoLevels Then
-                AddChildren(newGD, levelNo + 1)
+                AddChildren(child, levelNo + 1)
             End If
-            gd.Children.Add(newGD)
+            parent.Children.Add(child)
         Next
     End Sub
 
