@@ -177,16 +177,16 @@ Public Class clsMenuItem
         End Set
     End Property
 
-    Dim name As String
+    Dim m_description As String
     Property Description() As String
         Get
-            Return name
+            Return m_description
         End Get
         Set(value As String)
             ' VB string equality treats Nothing and "" as equal, so switching between them raises
             ' nothing.
-            If name = value Then Exit Property
-            name = value
+            If m_description = value Then Exit Property
+            m_description = value
             Me.OnPropertyChanged("Description")
         End Set
     End Property
